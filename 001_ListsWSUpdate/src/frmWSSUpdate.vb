@@ -388,7 +388,6 @@ Public Class frmWSSUpdate
         blnLoading = True
         GetListItems()
         tabMain.SelectedTab = pagGetItems
-        blnLoading = False
 
         ' Submit is enabled only for settings under which ID is expected among the grid columns.
         ' WriteCAML depends on ID for updates and deletes.
@@ -399,6 +398,7 @@ Public Class frmWSSUpdate
         End If
         txtDiffGram.Text = ""
         txtCAML.Text = ""
+        blnLoading = False
     End Sub
 
     Private Sub GetListItems()
@@ -703,11 +703,11 @@ Public Class frmWSSUpdate
             docDiffGram.Load(strFile)
             Dim docCAML As New XmlDocument()
 
-            'Build CAML document from DiffGram changes
-            txtCAML.Text = "<Batch OnError='Continue' ListVersion='1'>" & strLine
             ' Suppresses btnSendCAML enabling while the batch text is built. The Finally resets
             ' it.
             blnLoading = True
+            'Build CAML document from DiffGram changes
+            txtCAML.Text = "<Batch OnError='Continue' ListVersion='1'>" & strLine
 
             'add the root document element if there are changes
             With docDiffGram
