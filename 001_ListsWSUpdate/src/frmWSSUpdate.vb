@@ -642,7 +642,7 @@ Public Class frmWSSUpdate
     Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
         ' The DiffGram file is written next to the executable and reread for display. When there
         ' are no changes it is deleted, so no stale file remains.
-        Dim strFile As String = Application.StartupPath & "\DiffGram.xml"
+        Dim strFile As String = Path.Combine(Application.StartupPath, "DiffGram.xml")
 
         'stop if user hasn't made changes to grid
         If dsItems.HasChanges() Then

@@ -1,0 +1,8 @@
+#!/usr/bin/env bash
+# Runs the tests under Mono in a virtual X display with a window manager and a tray, as the
+# forms' minimise and tray icon need. Build first: dotnet build All.slnx -c Release
+# The runner is copied beside the tests, so that the programs' StartupPath is this folder.
+set -e
+cd "$(dirname "$0")/bin/Release/net48"
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* .
+timeout 900 xvfb-run -a sh -c 'openbox >/dev/null 2>&1 & trayer >/dev/null 2>&1 & sleep 1; mono xunit.console.exe Tests.dll -noappdomain'
