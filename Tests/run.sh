@@ -4,5 +4,5 @@
 # The runner is copied beside the tests, so that the programs' StartupPath is this folder.
 set -e
 cd "$(dirname "$0")/bin/Release/net48"
-cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* .
+cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/* .
 timeout 900 xvfb-run -a sh -c 'openbox >/dev/null 2>&1 & trayer >/dev/null 2>&1 & sleep 1; mono xunit.console.exe Tests.dll -noappdomain'
