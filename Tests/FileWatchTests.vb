@@ -124,10 +124,10 @@ Public Class FileWatchTests
                    File.AppendAllText(strFile, " and more")
                    Assert.True(Ui.WaitFor(Function() lstStatus.Contains("File Changed: " & strFile)), String.Join("|", lstStatus))
                    File.Delete(strFile)
-                   Assert.True(Ui.WaitFor(Function() frm.StatusBar1.Text = "File Deleted: " & strFile))
+                   Assert.True(Ui.WaitFor(Function() lstStatus.Contains("File Deleted: " & strFile)), String.Join("|", lstStatus))
                    ' Mono's watcher reports a rename as a delete and a create, so the rename is raised here.
                    Invoke(frm.FileSystemWatcher1, "OnRenamed", New RenamedEventArgs(WatcherChangeTypes.Renamed, strFolder, "c.txt", "b.txt"))
-                   Assert.True(Ui.WaitFor(Function() frm.StatusBar1.Text = "File Renamed: " & strRenamed))
+                   Assert.True(Ui.WaitFor(Function() lstStatus.Contains("File Renamed: " & strRenamed)), String.Join("|", lstStatus))
                    Assert.Equal(frm.StatusBar1.Text, frm.NotifyIcon1.Text)
                End Sub)
     End Sub
