@@ -44,12 +44,18 @@ Public Class ListsWSUpdateTests
         prcServer.WaitForExit()
     End Sub
 
-    ''' <summary>Opens the form, gets the lists, selects one and gets its schema.</summary>
-    Private Function OpenList(ByVal strList As String) As frmWSSUpdate
+    ''' <summary>Opens the form and gets the lists from the stand-in.</summary>
+    Private Function GetLists() As frmWSSUpdate
         Dim frm As New frmWSSUpdate()
         frm.Show()
         Ui.Answers.Enqueue(strServer)
         frm.btnGetLists.PerformClick()
+        Return frm
+    End Function
+
+    ''' <summary>Opens the form, gets the lists, selects one and gets its schema.</summary>
+    Private Function OpenList(ByVal strList As String) As frmWSSUpdate
+        Dim frm As frmWSSUpdate = GetLists()
         frm.lstLists.SelectedItem = strList
         frm.btnGetSchema.PerformClick()
         Return frm
@@ -66,10 +72,7 @@ Public Class ListsWSUpdateTests
     <Fact>
     Public Sub GetListsFillsTheListBox()
         Ui.Run(Sub()
-                   Dim frm As New frmWSSUpdate()
-                   frm.Show()
-                   Ui.Answers.Enqueue(strServer)
-                   frm.btnGetLists.PerformClick()
+                   Dim frm As frmWSSUpdate = GetLists()
                    Assert.Equal({"Tasks", "Contacts"}, frm.lstLists.Items.Cast(Of String)())
                    Assert.Empty(Ui.Messages)
                End Sub)
@@ -98,10 +101,7 @@ Public Class ListsWSUpdateTests
     <Fact>
     Public Sub SelectingAListFillsItsDetails()
         Ui.Run(Sub()
-                   Dim frm As New frmWSSUpdate()
-                   frm.Show()
-                   Ui.Answers.Enqueue(strServer)
-                   frm.btnGetLists.PerformClick()
+                   Dim frm As frmWSSUpdate = GetLists()
                    Assert.False(frm.btnGetSchema.Enabled)
                    frm.lstLists.SelectedIndex = 0
                    Assert.Equal("{6F1E2A3B-4C5D-4E6F-8A9B-0C1D2E3F4A5B}", frm.txtName.Text)
