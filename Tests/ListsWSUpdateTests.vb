@@ -207,6 +207,34 @@ Public Class ListsWSUpdateTests
     End Sub
 
     <Fact>
+    Public Sub SubmitDeletesRowItems1BesideRowItems10()
+        Ui.Run(Sub()
+                   Dim frm As frmWSSUpdate = OpenList("Tasks")
+                   frm.btnGetItems.PerformClick()
+                   Dim dtItems As DataTable = Items(frm)
+                   dtItems.Rows(0).Delete()
+                   For lngCount As Integer = 1 To 9
+                       dtItems.Rows.Add(Nothing, "Not Started", "2027-02-01 00:00:00")
+                   Next
+                   frm.btnSubmit.PerformClick()
+                   Assert.Contains("Cmd='Delete'>" & vbCrLf & "    <Field Name='ID'>1</Field>", frm.txtCAML.Text)
+                   Assert.Equal(10, CountOf(frm.txtResult.Text, "<ErrorCode>0x00000000</ErrorCode>"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SubmitAfterFailedPopulateSaysThereAreNoChanges()
+        Ui.Run(Sub()
+                   Dim frm As frmWSSUpdate = OpenList("Tasks")
+                   frm.txtName.Text = "NoSuchList"
+                   frm.btnGetItems.PerformClick()
+                   Assert.StartsWith("List Generation Exception: ", Ui.Messages.Single())
+                   frm.btnSubmit.PerformClick()
+                   Assert.Equal("No Changes Made: There are no DataSet changes to submit.", Ui.Messages(1))
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SubmitWithoutEditsSaysSo()
         Ui.Run(Sub()
                    Dim frm As frmWSSUpdate = OpenList("Tasks")
@@ -241,10 +269,15 @@ Public Class ListsWSUpdateTests
                    frm.btnSendCAML.PerformClick()
                    Assert.StartsWith("Error Processing CAML Document: ", Ui.Messages.Single())
 
-                   frm.txtCAML.Text = "<Batch><Method ID='1' Cmd='Delete'><Field Name='ID'>9</Field></Method></Batch>"
+                   frm.txtCAML.Text = "<Batch><Method ID='1' Cmd='Update'><Field Name='ID'>2</Field></Method>" & _
+                       "<Method ID='2' Cmd='Delete'><Field Name='ID'>9</Field></Method></Batch>"
                    frm.btnSendCAML.PerformClick()
                    Assert.StartsWith("CAML Update Error: The UpdateListItems Web method reported one or more errors.", Ui.Messages(1))
                    Assert.Contains("0x81020016", frm.txtResult.Text)
+
+                   frm.txtCAML.Text = "<Batch></Batch>"
+                   frm.btnSendCAML.PerformClick()
+                   Assert.Equal(2, Ui.Messages.Count)
                End Sub)
     End Sub
 

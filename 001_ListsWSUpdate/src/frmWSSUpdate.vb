@@ -17,10 +17,11 @@ Public Class frmWSSUpdate
 #Region "Class-level declarations"
 
     ''' <summary>
-    ''' One proxy serves the whole session. Its Url is rewritten only once, on the first successful
-    ''' prompt.
+    ''' One proxy serves the whole session. Its Url is rewritten from the default Url at each
+    ''' prompt, which appears until the lists load.
     ''' </summary>
     Dim prxListWS As New ListsWSUpdate.SharePoint.Lists()
+    Dim strDefaultUrl As String = prxListWS.Url
     Dim dsItems As DataSet
     Dim strComputer As String = SystemInformation.ComputerName
     Dim strWSSvDir As String
@@ -32,8 +33,8 @@ Public Class frmWSSUpdate
     ''' </summary>
     Dim astrList(1, 4) As String
     ''' <summary>
-    ''' Rows are ReDim'd to the count of schema fields. Each row holds up to 16 "Attribute="value""
-    ''' strings for one kept field.
+    ''' Rows are ReDim'd to the count of schema fields. Each row holds the "Attribute="value""
+    ''' strings for one kept field: 16 columns, more when a field has more attributes.
     ''' </summary>
     Dim astrCols(1, 15) As String
     ''' <summary>
@@ -58,15 +59,14 @@ Public Class frmWSSUpdate
             prxListWS.Credentials = System.Net.CredentialCache.DefaultCredentials
             prxListWS.Timeout = 30000
 
-            ' The prompt appears only while no server is set. After the first Replace the Url no
-            ' longer holds "localhost", so a later Replace would change nothing; that is why the
-            ' message asks for a new session.
+            ' The prompt appears only while no server is set, so the message asks for a new
+            ' session to change a server that answered.
             If strWSSvDir = "" Then
                 strMsg = "Type the ComputerName[/VirtualDirectory] for your Windows SharePoint " & _
                     "Services site and click OK. The default is 'localhost'. " & _
                     "Start another session to change the server."
                 strWSSvDir = InputBox(strMsg, "WSS Server Name/VirtualDirectory", "localhost")
-                prxListWS.Url = Replace(prxListWS.Url, "localhost", strWSSvDir)
+                prxListWS.Url = Replace(strDefaultUrl, "localhost", strWSSvDir)
             End If
 
             nodeList = prxListWS.GetListCollection   'Invoke Web method
@@ -168,8 +168,6 @@ Public Class frmWSSUpdate
                 xnodeItem = prxListWS.GetList(txtName.Text)
                 nodeSchema = xnodeItem.FirstChild        'get schema
             End If
-            ' A field with more than 16 attributes overflows the second dimension. The Catch below
-            ' then reports the exception.
             ReDim astrCols(nodeSchema.ChildNodes.Count, 15)
 
             For lngCount1 = 0 To nodeSchema.ChildNodes.Count - 1
@@ -210,6 +208,10 @@ Public Class frmWSSUpdate
 
                     'if not hidden or extraneous, list attributes and copy name and display name
                     If Not blnData Then
+                        ' A field with more than 16 attributes widens every row to hold them.
+                        If nodeAttribs.Attributes.Count > UBound(astrCols, 2) + 1 Then
+                            ReDim Preserve astrCols(UBound(astrCols, 1), nodeAttribs.Attributes.Count - 1)
+                        End If
                         For lngCount2 = 0 To nodeAttribs.Attributes.Count - 1
                             ' These strings are what lstColumns_SelectedIndexChanged shows in
                             ' lstAttribs for the selected row.
@@ -310,7 +312,7 @@ Public Class frmWSSUpdate
         With lstColumns
             If .SelectedIndex >= 0 Then
                 lstAttribs.Items.Clear()
-                For lngIndex = 0 To 14
+                For lngIndex = 0 To UBound(astrCols, 2)
                     If astrCols(.SelectedIndex, lngIndex) <> "" Then
                         lstAttribs.Items.Add(astrCols(.SelectedIndex, lngIndex))
                     End If
@@ -631,6 +633,7 @@ Public Class frmWSSUpdate
 
         'add width of cell border line
         lngMaxWidth = lngMaxWidth + lngWidth
+        grGraphics.Dispose()
         Return lngMaxWidth
 
     End Function
@@ -644,8 +647,8 @@ Public Class frmWSSUpdate
         ' are no changes it is deleted, so no stale file remains.
         Dim strFile As String = Path.Combine(Application.StartupPath, "DiffGram.xml")
 
-        'stop if user hasn't made changes to grid
-        If dsItems.HasChanges() Then
+        'stop if user hasn't made changes to grid, or no grid was loaded
+        If Not (dsItems Is Nothing) AndAlso dsItems.HasChanges() Then
             WriteDiffGram(strFile)
             WriteCAML(strFile)
         Else
@@ -767,8 +770,9 @@ Public Class frmWSSUpdate
 
                             'get all the deleted rows even if all the states were merged
                         ElseIf node.ParentNode.Name = "diffgr:before" Then
-                            ' An original with no current counterpart is a deleted row.
-                            If InStr(strMethods, node.Attributes(0).Value) = 0 Then
+                            ' An original with no current counterpart is a deleted row. Ids are
+                            ' matched whole, so Items1 is not found inside Items10.
+                            If InStr(" " & strMethods, " " & node.Attributes(0).Value & " ") = 0 Then
 
                                 'create delete method(s)
                                 strCAMLBatch = "  <Method ID='" & node.Attributes(0).Value & _
@@ -831,13 +835,12 @@ Public Class frmWSSUpdate
                     collNodes = nodeCAML.ChildNodes(lngCount)
                     If collNodes.HasChildNodes Then
                         strResult = collNodes.FirstChild.InnerText
-                        If strResult = "0x00000000" Or strResult = "0" Then
+                        If strResult <> "0x00000000" And strResult <> "0" Then
                             blnSuccess = False
                             Exit For
                         End If
                     Else
                         blnSuccess = True
-                        Exit Sub
                     End If
                 Next
             Else
@@ -845,7 +848,7 @@ Public Class frmWSSUpdate
             End If
 
             'tell user update failed
-            If blnSuccess Then
+            If Not blnSuccess Then
                 Cursor = Cursors.Default
                 strMessage = "The UpdateListItems Web method reported one or more errors. "
                 strMessage = strMessage & "Check the Update Result tab page for more information on the errors."
