@@ -133,12 +133,15 @@ Public Class frmWatch
                     ' these states.
                     Dim bmp As Bitmap = CType(ImageList1.Images(0), Bitmap)
                     NotifyIcon1.Icon = Icon.FromHandle(bmp.GetHicon)
+                    bmp.Dispose()
                 Case MonitorState.msMonitoring
                     Dim bmp As Bitmap = CType(ImageList1.Images(1), Bitmap)
                     NotifyIcon1.Icon = Icon.FromHandle(bmp.GetHicon)
+                    bmp.Dispose()
                 Case MonitorState.msFileChanged
                     Dim bmp As Bitmap = CType(ImageList1.Images(2), Bitmap)
                     NotifyIcon1.Icon = Icon.FromHandle(bmp.GetHicon)
+                    bmp.Dispose()
             End Select
         End If
         'this property makes tooltips for the tray icon
@@ -155,6 +158,7 @@ Public Class frmWatch
             FileSystemWatcher1.Path = Path.GetDirectoryName(txtWatchPath.Text)
             FileSystemWatcher1.Filter = Path.GetFileName(txtWatchPath.Text)
         Else
+            ctxMonitor.Checked = False
             StatusBar1.Text = "A valid path wasn't specified..."
             Return
         End If
