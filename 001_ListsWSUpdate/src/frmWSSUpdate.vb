@@ -839,8 +839,6 @@ Public Class frmWSSUpdate
                             blnSuccess = False
                             Exit For
                         End If
-                    Else
-                        blnSuccess = True
                     End If
                 Next
             Else
