@@ -94,10 +94,10 @@ Public Class frmWatch
         SetNotifyIcon(MonitorState.msFileChanged, msg)
     End Sub
     Private Sub fsw_Renamed(ByVal sender As Object, ByVal e As System.IO.RenamedEventArgs) Handles FileSystemWatcher1.Renamed
-        Dim msg As Object
+        Dim msg As String
         msg = "File Renamed: " + e.FullPath
         Beep()
-        SetNotifyIcon(MonitorState.msFileChanged, CStr(msg))
+        SetNotifyIcon(MonitorState.msFileChanged, msg)
     End Sub
     Private Sub NotifyIcon1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NotifyIcon1.DoubleClick
         ToggleMonitor()
