@@ -698,7 +698,7 @@ Public Class frmWSSUpdate
         Dim strMethods As String
         Dim strValue As String
         Dim collNodes As Xml.XmlNodeList
-        Dim collZeros As Xml.XmlNode
+        Dim nodeField As Xml.XmlNode
 
         Try
             'load the DiffGram into an XmlDocument
@@ -744,20 +744,20 @@ Public Class frmWSSUpdate
                             'get the column values for the updates and change them into attributes
                             If node.HasChildNodes Then
                                 For lngCount1 = 0 To node.ChildNodes.Count - 1
-                                    collZeros = node.ChildNodes.Item(lngCount1)
+                                    nodeField = node.ChildNodes.Item(lngCount1)
 
-                                    If blnInserting And collZeros.Name = "ID" Then
+                                    If blnInserting And nodeField.Name = "ID" Then
                                         'insert row, remove ID value
                                         strCAMLBatch = strCAMLBatch & _
                                             "    <Field Name='ID'>New</Field>" & strLine
                                     Else
                                         ' "&" must be escaped first. Otherwise the "&" in "&lt;"
                                         ' and "&gt;" would be escaped again.
-                                        strValue = Replace(collZeros.InnerText, "&", "&amp;")
+                                        strValue = Replace(nodeField.InnerText, "&", "&amp;")
                                         strValue = Replace(strValue, "<", "&lt;")
                                         strValue = Replace(strValue, ">", "&gt;")
                                         strCAMLBatch = strCAMLBatch & _
-                                            "    <Field Name='" & collZeros.Name & "'>" & _
+                                            "    <Field Name='" & nodeField.Name & "'>" & _
                                             strValue & "</Field>" & strLine
                                     End If
                                 Next lngCount1
@@ -807,7 +807,7 @@ Public Class frmWSSUpdate
     End Sub
 
     Private Sub UpdateList()
-        Dim collNodes As Xml.XmlNode
+        Dim nodeResult As Xml.XmlNode
         Dim lngCount As Integer
         Dim strMessage As String
         Dim strResult As String
@@ -832,9 +832,9 @@ Public Class frmWSSUpdate
             'if any errors, put up message
             If nodeCAML.HasChildNodes Then
                 For lngCount = 0 To nodeCAML.ChildNodes.Count - 1
-                    collNodes = nodeCAML.ChildNodes(lngCount)
-                    If collNodes.HasChildNodes Then
-                        strResult = collNodes.FirstChild.InnerText
+                    nodeResult = nodeCAML.ChildNodes(lngCount)
+                    If nodeResult.HasChildNodes Then
+                        strResult = nodeResult.FirstChild.InnerText
                         If strResult <> "0x00000000" And strResult <> "0" Then
                             blnSuccess = False
                             Exit For
