@@ -451,7 +451,6 @@ Public Class frmWSSUpdate
                             strColumns(lngCount1, 1) = strName
                         End If
 
-                        strTest = "System.String"
                         ' ID counts only as the first checked column. The Delete CAML below reads
                         ' the ID from the first child of each row.
                         If lngCount1 = 0 And strColumns(0, 0) = "ID" Then
@@ -460,7 +459,7 @@ Public Class frmWSSUpdate
 
                         'add a column to the DataTable for each column in the View
                         dtItems.Columns.Add(strColumns(lngCount1, 0), _
-                            System.Type.GetType(strTest))
+                            GetType(String))
 
                         If chkUseDisplayName.Checked Then
                             ' Only the DataColumn name changes. Values are still matched using
@@ -527,12 +526,11 @@ Public Class frmWSSUpdate
                                                 'Date; insert slashes to display date fields properly
                                                 If lngCount3 < 14 Then
                                                     'strip instants and time zone for tpCreated and tpModified
-                                                    Dim chr As Char = "0"
                                                     ' The dot position sets the zero run to remove. A
                                                     ' dot at position 11 gives "000", and Replace
                                                     ' removes every "000" in the value, not only the
                                                     ' first.
-                                                    Dim strZeros As String = New String(chr, 14 - lngCount3)
+                                                    Dim strZeros As String = New String("0"c, 14 - lngCount3)
                                                     strTest = Replace(strTest, strZeros, "")
                                                 End If
                                             End If
@@ -704,7 +702,6 @@ Public Class frmWSSUpdate
             'load the DiffGram into an XmlDocument
             docDiffGram.XmlResolver = Nothing
             docDiffGram.Load(strFile)
-            Dim docCAML As New XmlDocument()
 
             ' Suppresses btnSendCAML enabling while the batch text is built. The Finally resets
             ' it.
@@ -765,7 +762,6 @@ Public Class frmWSSUpdate
 
                                 'add the CAML for the current row to the CAML document
                                 txtCAML.Text = txtCAML.Text & strCAMLBatch
-                            Else
                             End If
 
                             'get all the deleted rows even if all the states were merged
@@ -798,8 +794,7 @@ Public Class frmWSSUpdate
             btnRefreshGrid.Enabled = True
 
         Catch eApp As Exception
-            Dim strMessage As String = eApp.Message
-            MsgBox(strMessage, MsgBoxStyle.Exclamation, "Error Creating or Executing CAML Document")
+            MsgBox(eApp.Message, MsgBoxStyle.Exclamation, "Error Creating or Executing CAML Document")
 
         Finally
             blnLoading = False
